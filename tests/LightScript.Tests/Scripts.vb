@@ -23,7 +23,31 @@ Friend Module Scripts
         ScriptHost.Tick()
     End Sub
 
+    Friend Sub Ticks(count As Integer)
+        For i = 1 To count
+            ScriptHost.Tick()
+        Next
+    End Sub
+
+    Friend ReadOnly Property Character As Ped
+        Get
+            Return ScriptHost.Player.Character
+        End Get
+    End Property
+
+    ''' <summary>Gives the ped that weapon with that ammo and makes it current, as the Host's weapon command.</summary>
+    Friend Sub Arm(ped As Ped, weapon As Weapon, ammo As Integer)
+        ped.Weapons(weapon).Ammo = ammo
+        ped.Weapons.Current = ped.Weapons(weapon)
+    End Sub
+
     Friend Function Lights(model As String) As [Object]()
         Return World.GetAllObjects(model)
     End Function
+
+    ''' <summary>The light is attached to the ped at that offset from its position.</summary>
+    Friend Sub AssertAttached(ped As Ped, x As Single, y As Single, z As Single, light As [Object])
+        Assert.Same(ped, light.AttachedTo)
+        Assert.True(light.Position.DistanceTo(ped.Position + New Vector3(x, y, z)) < 0.0001)
+    End Sub
 End Module
