@@ -59,8 +59,6 @@ Namespace Native
                 Case "IS_CHAR_PLAYING_ANIM"
                     Dim ped = CType(args(0), Ped)
                     Return ped.AnimSet = CStr(args(1)) AndAlso ped.AnimName = CStr(args(2))
-                Case Else
-                    Throw New NotSupportedException("native " & name)
             End Select
             Return Nothing
         End Function
