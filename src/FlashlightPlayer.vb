@@ -34,6 +34,14 @@ Public Class FlashlightPlayer
         ' becomes True, no light appears, and the next press only runs the delete pass.
         flash = Not flash
         If flash Then
+            ' A light left by the refresh key is removed first, so no second one is stacked on the hand.
+            For Each light_object As GTA.Object In World.GetAllObjects("light_1")
+                If Exists(light_object) AndAlso light_object IsNot Nothing Then
+                    If light_object.Position.DistanceTo(Player.Character.Position) <= 0.5 Then
+                        light_object.Delete()
+                    End If
+                End If
+            Next
             ' Read before the Exists check on the ped, so this line runs even when that check
             ' later fails.
             Dim currentWeapon As Weapon = Player.Character.Weapons.Current
@@ -55,8 +63,8 @@ Public Class FlashlightPlayer
                         ' second is the rotation. For this weapon the light sits 0.22 back and
                         ' 0.012 down on the bone's axes, turned 0.07 about Y.
                         Light1.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
-                        ' 100 ms here against 1000 ms in Flashlight2. The handler does not return
-                        ' until the wait ends.
+                        ' 100 ms here, where Flashlight2 shows its light first and then waits 1000 ms.
+                        ' The handler does not return until the wait ends.
                         Wait(100)
                         ' The object may be gone by the time the wait ends, so its existence is
                         ' checked again before it is shown.
@@ -506,22 +514,22 @@ Public Class FlashlightPlayer
                 If Exists(Light1) AndAlso Light1 IsNot Nothing Then
                     Light1.Visible = False
                     Light1.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
-                    ' 1000 ms, ten times the toggle's 100 ms. This wait also decides how often the
-                    ' tick handler can rebuild the light while moving.
-                    Wait(1000)
                     If Exists(Light1) AndAlso Light1 IsNot Nothing Then
                         Light1.Visible = True
                     End If
+                    ' 1000 ms, ten times the toggle's 100 ms, with the light already shown. This
+                    ' wait also decides how often the tick handler can rebuild the light while moving.
+                    Wait(1000)
                 Else
                     ' One retry when the first spawn gave no usable object.
                     Light1 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light1) AndAlso Light1 IsNot Nothing Then
                         Light1.Visible = False
                         Light1.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
-                        Wait(1000)
                         If Exists(Light1) AndAlso Light1 IsNot Nothing Then
                             Light1.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -531,19 +539,19 @@ Public Class FlashlightPlayer
                 If Exists(Light2) AndAlso Light2 IsNot Nothing Then
                     Light2.Visible = False
                     Light2.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
-                    Wait(1000)
                     If Exists(Light2) AndAlso Light2 IsNot Nothing Then
                         Light2.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light2 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light2) AndAlso Light2 IsNot Nothing Then
                         Light2.Visible = False
                         Light2.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
-                        Wait(1000)
                         If Exists(Light2) AndAlso Light2 IsNot Nothing Then
                             Light2.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -553,19 +561,19 @@ Public Class FlashlightPlayer
                 If Exists(Light3) AndAlso Light3 IsNot Nothing Then
                     Light3.Visible = False
                     Light3.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
-                    Wait(1000)
                     If Exists(Light3) AndAlso Light3 IsNot Nothing Then
                         Light3.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light3 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light3) AndAlso Light3 IsNot Nothing Then
                         Light3.Visible = False
                         Light3.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
-                        Wait(1000)
                         If Exists(Light3) AndAlso Light3 IsNot Nothing Then
                             Light3.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -575,19 +583,19 @@ Public Class FlashlightPlayer
                 If Exists(Light4) AndAlso Light4 IsNot Nothing Then
                     Light4.Visible = False
                     Light4.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
-                    Wait(1000)
                     If Exists(Light4) AndAlso Light4 IsNot Nothing Then
                         Light4.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light4 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light4) AndAlso Light4 IsNot Nothing Then
                         Light4.Visible = False
                         Light4.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
-                        Wait(1000)
                         If Exists(Light4) AndAlso Light4 IsNot Nothing Then
                             Light4.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -597,19 +605,19 @@ Public Class FlashlightPlayer
                 If Exists(Light5) AndAlso Light5 IsNot Nothing Then
                     Light5.Visible = False
                     Light5.AttachToPed(Ped, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                    Wait(1000)
                     If Exists(Light5) AndAlso Light5 IsNot Nothing Then
                         Light5.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light5 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light5) AndAlso Light5 IsNot Nothing Then
                         Light5.Visible = False
                         Light5.AttachToPed(Ped, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                        Wait(1000)
                         If Exists(Light5) AndAlso Light5 IsNot Nothing Then
                             Light5.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -619,19 +627,19 @@ Public Class FlashlightPlayer
                 If Exists(Light6) AndAlso Light6 IsNot Nothing Then
                     Light6.Visible = False
                     Light6.AttachToPed(Ped, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                    Wait(1000)
                     If Exists(Light6) AndAlso Light6 IsNot Nothing Then
                         Light6.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light6 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light6) AndAlso Light6 IsNot Nothing Then
                         Light6.Visible = False
                         Light6.AttachToPed(Ped, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                        Wait(1000)
                         If Exists(Light6) AndAlso Light6 IsNot Nothing Then
                             Light6.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -641,19 +649,19 @@ Public Class FlashlightPlayer
                 If Exists(Light7) AndAlso Light7 IsNot Nothing Then
                     Light7.Visible = False
                     Light7.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
-                    Wait(1000)
                     If Exists(Light7) AndAlso Light7 IsNot Nothing Then
                         Light7.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light7 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light7) AndAlso Light7 IsNot Nothing Then
                         Light7.Visible = False
                         Light7.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
-                        Wait(1000)
                         If Exists(Light7) AndAlso Light7 IsNot Nothing Then
                             Light7.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -663,19 +671,19 @@ Public Class FlashlightPlayer
                 If Exists(Light8) AndAlso Light8 IsNot Nothing Then
                     Light8.Visible = False
                     Light8.AttachToPed(Ped, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
-                    Wait(1000)
                     If Exists(Light8) AndAlso Light8 IsNot Nothing Then
                         Light8.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light8 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light8) AndAlso Light8 IsNot Nothing Then
                         Light8.Visible = False
                         Light8.AttachToPed(Ped, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
-                        Wait(1000)
                         If Exists(Light8) AndAlso Light8 IsNot Nothing Then
                             Light8.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -687,19 +695,19 @@ Public Class FlashlightPlayer
                 If Exists(Light9) AndAlso Light9 IsNot Nothing Then
                     Light9.Visible = False
                     Light9.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
-                    Wait(1000)
                     If Exists(Light9) AndAlso Light9 IsNot Nothing Then
                         Light9.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light9 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light9) AndAlso Light9 IsNot Nothing Then
                         Light9.Visible = False
                         Light9.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
-                        Wait(1000)
                         If Exists(Light9) AndAlso Light9 IsNot Nothing Then
                             Light9.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -709,19 +717,19 @@ Public Class FlashlightPlayer
                 If Exists(Light10) AndAlso Light10 IsNot Nothing Then
                     Light10.Visible = False
                     Light10.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
-                    Wait(1000)
                     If Exists(Light10) AndAlso Light10 IsNot Nothing Then
                         Light10.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light10 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light10) AndAlso Light10 IsNot Nothing Then
                         Light10.Visible = False
                         Light10.AttachToPed(Ped, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
-                        Wait(1000)
                         If Exists(Light10) AndAlso Light10 IsNot Nothing Then
                             Light10.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -731,19 +739,19 @@ Public Class FlashlightPlayer
                 If Exists(Light11) AndAlso Light11 IsNot Nothing Then
                     Light11.Visible = False
                     Light11.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
-                    Wait(1000)
                     If Exists(Light11) AndAlso Light11 IsNot Nothing Then
                         Light11.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     Light11 = World.CreateObject("light_1", Ped.Position)
                     If Exists(Light11) AndAlso Light11 IsNot Nothing Then
                         Light11.Visible = False
                         Light11.AttachToPed(Ped, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
-                        Wait(1000)
                         If Exists(Light11) AndAlso Light11 IsNot Nothing Then
                             Light11.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If

@@ -26,6 +26,14 @@ Public Class LasersightPlayer
         ' entry below and no light gets placed.
         flash = Not flash
         If flash = True Then
+            ' A light placed with the once key is removed first, so no second one is stacked on the hand.
+            For Each obj As GTA.Object In World.GetAllObjects("light_2")
+                If Exists(obj) AndAlso obj IsNot Nothing Then
+                    If obj.Position.DistanceTo(Player.Character.Position) <= 0.5 Then
+                        obj.Delete()
+                    End If
+                End If
+            Next
             ' The weapon is read once at the moment of the key press. Only the weapon types listed
             ' below get a light. Any other weapon leaves the player without one.
             Dim wep As Weapon = Player.Character.Weapons.Current
@@ -439,8 +447,8 @@ Public Class LasersightPlayer
     End Sub
     ''' <summary>
     ''' Places a light for the current weapon using the same per-weapon offsets as the toggle
-    ''' handler. It waits 1000 ms instead of 100 before showing the light, and it does not change
-    ''' the toggle flag.
+    ''' handler. It shows the light at once and then waits 1000 ms, and it does not change the
+    ''' toggle flag.
     ''' </summary>
     Private Sub Flashlight2()
         ' The weapon is read before the player check below. Only the placement depends on that
@@ -454,21 +462,21 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
-                    ' This longer pause also delays the caller. When called from the tick, it sets
-                    ' how often sprint or aim can rebuild the light.
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    ' This longer pause, with the light already shown, also delays the caller. When
+                    ' called from the tick, it sets how often sprint or aim can rebuild the light.
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -477,19 +485,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -498,19 +506,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -519,19 +527,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -540,19 +548,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -561,19 +569,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -582,19 +590,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -603,19 +611,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -624,19 +632,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -645,19 +653,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If
@@ -666,19 +674,19 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
-                    Wait(1000)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = True
                     End If
+                    Wait(1000)
                 Else
                     obj = World.CreateObject("light_2", p.Position)
                     If Exists(obj) AndAlso obj IsNot Nothing Then
                         obj.Visible = False
                         obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
-                        Wait(1000)
                         If Exists(obj) AndAlso obj IsNot Nothing Then
                             obj.Visible = True
                         End If
+                        Wait(1000)
                     End If
                 End If
             End If

@@ -36,9 +36,9 @@ Public Class PlayerSetup
             ' then exceed the 100 that is restored on switch-back.
             Player.MaxArmor = 10000
             Player.MaxHealth = 10000
+            Player.Model = pedmodel
             Player.Character.Health = pHealth
             Player.Character.Armor = pArmor
-            Player.Model = pedmodel
             ' Character is read only after Player.Model is set.
             Dim Character As Ped = Player.Character
             ''''''''''class character ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''

@@ -247,13 +247,14 @@ Public Class Player
         Skin = New Skin(Me)
     End Sub
 
-    ''' <summary>Setting it changes the character's model; the ped stays the same.</summary>
+    ''' <summary>Setting it replaces the character with a new ped of that model at the same place; the old ped is gone.</summary>
     Public Property Model As Model
         Get
             Return Character.Model
         End Get
         Set(value As Model)
-            Character.Model = value
+            ScriptHost.Peds.Remove(Character)
+            _Character = World.CreatePed(value, Character.Position)
         End Set
     End Property
 End Class
