@@ -66,13 +66,13 @@ Public Class FlashlightBodyGuards
     ''' Binds each action to a key read from SETTINGS. The key given here is the default.
     ''' </summary>
     Public Sub New()
-        BindKey(Settings.GetValueKey("Enable Bodyguard Flashlights", "SETTINGS", Keys.J), New KeyPressDelegate(AddressOf FlashlightBG))
-        BindKey(Settings.GetValueKey("Enable Bodyguard Laser Sights", "SETTINGS", Keys.K), New KeyPressDelegate(AddressOf LaserSightBG))
-        BindKey(Settings.GetValueKey("Spawn Custom Bodyguard 2", "SETTINGS", Keys.N), New KeyPressDelegate(AddressOf BuildABodyguard2))
-        BindKey(Settings.GetValueKey("Spawn Custom Bodyguard 3", "SETTINGS", Keys.M), New KeyPressDelegate(AddressOf BuildABodyguard3))
-        BindKey(Settings.GetValueKey("Spawn Custom Bodyguard 1", "SETTINGS", Keys.B), New KeyPressDelegate(AddressOf BuildABodyguard1))
-        BindKey(Settings.GetValueKey("Disolve Group", "SETTINGS", Keys.L), New KeyPressDelegate(AddressOf BodyguardWithLightRemoval))
-        BindKey(Settings.GetValueKey("Jump To Evening", "SETTINGS", Keys.T), New KeyPressDelegate(AddressOf FirstDark))
+        BindKey(Settings.GetValueKey("Enable Bodyguard Flashlights", "SETTINGS", Keys.J), AddressOf FlashlightBG)
+        BindKey(Settings.GetValueKey("Enable Bodyguard Laser Sights", "SETTINGS", Keys.K), AddressOf LaserSightBG)
+        BindKey(Settings.GetValueKey("Spawn Custom Bodyguard 2", "SETTINGS", Keys.N), AddressOf BuildABodyguard2)
+        BindKey(Settings.GetValueKey("Spawn Custom Bodyguard 3", "SETTINGS", Keys.M), AddressOf BuildABodyguard3)
+        BindKey(Settings.GetValueKey("Spawn Custom Bodyguard 1", "SETTINGS", Keys.B), AddressOf BuildABodyguard1)
+        BindKey(Settings.GetValueKey("Disolve Group", "SETTINGS", Keys.L), AddressOf BodyguardWithLightRemoval)
+        BindKey(Settings.GetValueKey("Jump To Evening", "SETTINGS", Keys.T), AddressOf FirstDark)
     End Sub
 
     ''' <summary>
@@ -292,8 +292,6 @@ Public Class FlashlightBodyGuards
                 If target.isInGroup Then
                     If Not target = Player.Character Then
 
-                        Dim v As Vector3 = Nothing
-
                         If Exists(target) Then
                             If Not target Is Nothing Then
 
@@ -301,8 +299,7 @@ Public Class FlashlightBodyGuards
                                 For Each obj In World.GetAllObjects(New Model("light_1"))
                                     If Exists(obj) Then
                                         If Not obj Is Nothing Then
-                                            v = obj.Position
-                                            If v.DistanceTo(target.position) <= 0.5 Then
+                                            If obj.Position.DistanceTo(target.position) <= 0.5 Then
                                                 obj.delete()
                                             End If
                                         End If
@@ -313,8 +310,7 @@ Public Class FlashlightBodyGuards
                                 For Each obj2 In World.GetAllObjects(New Model("light_2"))
                                     If Exists(obj2) Then
                                         If Not obj2 Is Nothing Then
-                                            v = obj2.Position
-                                            If v.DistanceTo(target.position) <= 0.5 Then
+                                            If obj2.Position.DistanceTo(target.position) <= 0.5 Then
                                                 obj2.delete()
                                             End If
                                         End If
@@ -337,11 +333,11 @@ Public Class FlashlightBodyGuards
                                     ' Hidden before attaching and shown only after the wait, so it
                                     ' is never visible at the spot where it was created.
                                     uzi_1.Visible = False
-                                    ' Bone 1232 with per-weapon position and rotation offsets.
+                                    ' The right hand bone, with per-weapon position and rotation offsets.
                                     ' Keep these in step with the same weapon in LaserSightBG and
                                     ' BuildWeapons1 to 3, so a rebuilt light sits where the
                                     ' spawned one did.
-                                    uzi_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                                    uzi_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                     ' Wait hands control back to the game for 100 ms per light. A
                                     ' key press therefore takes about 100 ms for each member
                                     ' holding a listed weapon. The object can also be removed in
@@ -362,7 +358,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(uzi_1) Then
                                     If Not uzi_1 Is Nothing Then
                                         uzi_1.Visible = False
-                                        uzi_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                                        uzi_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                         Wait(100)
                                         If Exists(uzi_1) Then
                                             If Not uzi_1 Is Nothing Then
@@ -382,7 +378,7 @@ Public Class FlashlightBodyGuards
                             If Exists(eagleEye_1) Then
                                 If Not eagleEye_1 Is Nothing Then
                                     eagleEye_1.Visible = False
-                                    eagleEye_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
+                                    eagleEye_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
                                     Wait(100)
                                     If Exists(eagleEye_1) Then
                                         If Not eagleEye_1 Is Nothing Then
@@ -395,7 +391,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(eagleEye_1) Then
                                     If Not eagleEye_1 Is Nothing Then
                                         eagleEye_1.Visible = False
-                                        eagleEye_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
+                                        eagleEye_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
                                         Wait(100)
                                         If Exists(eagleEye_1) Then
                                             If Not eagleEye_1 Is Nothing Then
@@ -412,7 +408,7 @@ Public Class FlashlightBodyGuards
                             If Exists(mp5_1) Then
                                 If Not mp5_1 Is Nothing Then
                                     mp5_1.Visible = False
-                                    mp5_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
+                                    mp5_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
                                     Wait(100)
                                     If Exists(mp5_1) Then
                                         If Not mp5_1 Is Nothing Then
@@ -425,7 +421,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(mp5_1) Then
                                     If Not mp5_1 Is Nothing Then
                                         mp5_1.Visible = False
-                                        mp5_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
+                                        mp5_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
                                         Wait(100)
                                         If Exists(mp5_1) Then
                                             If Not mp5_1 Is Nothing Then
@@ -443,7 +439,7 @@ Public Class FlashlightBodyGuards
                             If Exists(shotgun_1) Then
                                 If Not shotgun_1 Is Nothing Then
                                     shotgun_1.Visible = False
-                                    shotgun_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                    shotgun_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
                                     Wait(100)
                                     If Exists(shotgun_1) Then
                                         If Not shotgun_1 Is Nothing Then
@@ -456,7 +452,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(shotgun_1) Then
                                     If Not shotgun_1 Is Nothing Then
                                         shotgun_1.Visible = False
-                                        shotgun_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                        shotgun_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
                                         Wait(100)
                                         If Exists(shotgun_1) Then
                                             If Not shotgun_1 Is Nothing Then
@@ -474,7 +470,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar_1) Then
                                 If Not ar_1 Is Nothing Then
                                     ar_1.Visible = False
-                                    ar_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                    ar_1.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                                     Wait(100)
                                     If Exists(ar_1) Then
                                         If Not ar_1 Is Nothing Then
@@ -487,7 +483,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar_1) Then
                                     If Not ar_1 Is Nothing Then
                                         ar_1.Visible = False
-                                        ar_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                        ar_1.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                                         Wait(100)
                                         If Exists(ar_1) Then
                                             If Not ar_1 Is Nothing Then
@@ -504,7 +500,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar2_1) Then
                                 If Not ar2_1 Is Nothing Then
                                     ar2_1.Visible = False
-                                    ar2_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                                    ar2_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                     Wait(100)
                                     If Exists(ar2_1) Then
                                         If Not ar2_1 Is Nothing Then
@@ -517,7 +513,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar2_1) Then
                                     If Not ar2_1 Is Nothing Then
                                         ar2_1.Visible = False
-                                        ar2_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                                        ar2_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                         Wait(100)
                                         If Exists(ar2_1) Then
                                             If Not ar2_1 Is Nothing Then
@@ -534,7 +530,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar3_1) Then
                                 If Not ar3_1 Is Nothing Then
                                     ar3_1.Visible = False
-                                    ar3_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
+                                    ar3_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
                                     Wait(100)
                                     If Exists(ar3_1) Then
                                         If Not ar3_1 Is Nothing Then
@@ -547,7 +543,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar3_1) Then
                                     If Not ar3_1 Is Nothing Then
                                         ar3_1.Visible = False
-                                        ar3_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
+                                        ar3_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
                                         Wait(100)
                                         If Exists(ar3_1) Then
                                             If Not ar3_1 Is Nothing Then
@@ -564,7 +560,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar4_1) Then
                                 If Not ar4_1 Is Nothing Then
                                     ar4_1.Visible = False
-                                    ar4_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
+                                    ar4_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
                                     Wait(100)
                                     If Exists(ar4_1) Then
                                         If Not ar4_1 Is Nothing Then
@@ -577,7 +573,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar4_1) Then
                                     If Not ar4_1 Is Nothing Then
                                         ar4_1.Visible = False
-                                        ar4_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
+                                        ar4_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
                                         Wait(100)
                                         If Exists(ar4_1) Then
                                             If Not ar4_1 Is Nothing Then
@@ -596,7 +592,7 @@ Public Class FlashlightBodyGuards
                             If Exists(sniper_1) Then
                                 If Not sniper_1 Is Nothing Then
                                     sniper_1.Visible = False
-                                    sniper_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
+                                    sniper_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
                                     Wait(100)
                                     If Exists(sniper_1) Then
                                         If Not sniper_1 Is Nothing Then
@@ -609,7 +605,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(sniper_1) Then
                                     If Not sniper_1 Is Nothing Then
                                         sniper_1.Visible = False
-                                        sniper_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
+                                        sniper_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
                                         Wait(100)
                                         If Exists(sniper_1) Then
                                             If Not sniper_1 Is Nothing Then
@@ -626,7 +622,7 @@ Public Class FlashlightBodyGuards
                             If Exists(sniper2_1) Then
                                 If Not sniper2_1 Is Nothing Then
                                     sniper2_1.Visible = False
-                                    sniper2_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
+                                    sniper2_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
                                     Wait(100)
                                     If Exists(sniper2_1) Then
                                         If Not sniper2_1 Is Nothing Then
@@ -639,7 +635,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(sniper2_1) Then
                                     If Not sniper2_1 Is Nothing Then
                                         sniper2_1.Visible = False
-                                        sniper2_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
+                                        sniper2_1.AttachToPed(target, Bone.RightHand, New Vector3(0.028, -0.015, -0.005), New Vector3(0, 0, 0))
                                         Wait(100)
                                         If Exists(sniper2_1) Then
                                             If Not sniper2_1 Is Nothing Then
@@ -656,7 +652,7 @@ Public Class FlashlightBodyGuards
                             If Exists(rpg_1) Then
                                 If Not rpg_1 Is Nothing Then
                                     rpg_1.Visible = False
-                                    rpg_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
+                                    rpg_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
                                     Wait(100)
                                     If Exists(rpg_1) Then
                                         If Not rpg_1 Is Nothing Then
@@ -669,7 +665,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(rpg_1) Then
                                     If Not rpg_1 Is Nothing Then
                                         rpg_1.Visible = False
-                                        rpg_1.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
+                                        rpg_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
                                         Wait(100)
                                         If Exists(rpg_1) Then
                                             If Not rpg_1 Is Nothing Then
@@ -701,8 +697,6 @@ Public Class FlashlightBodyGuards
 
                         ' Same 0.5 search as FlashlightBG, so a member's flashlight is also
                         ' removed when the laser key is pressed.
-                        Dim v As Vector3 = Nothing
-
                         If Exists(target) Then
                             If Not target Is Nothing Then
 
@@ -710,8 +704,7 @@ Public Class FlashlightBodyGuards
                                 For Each obj In World.GetAllObjects(New Model("light_1"))
                                     If Exists(obj) Then
                                         If Not obj Is Nothing Then
-                                            v = obj.Position
-                                            If v.DistanceTo(target.position) <= 0.5 Then
+                                            If obj.Position.DistanceTo(target.position) <= 0.5 Then
                                                 obj.delete()
                                             End If
                                         End If
@@ -722,8 +715,7 @@ Public Class FlashlightBodyGuards
                                 For Each obj2 In World.GetAllObjects(New Model("light_2"))
                                     If Exists(obj2) Then
                                         If Not obj2 Is Nothing Then
-                                            v = obj2.Position
-                                            If v.DistanceTo(target.position) <= 0.5 Then
+                                            If obj2.Position.DistanceTo(target.position) <= 0.5 Then
                                                 obj2.delete()
                                             End If
                                         End If
@@ -740,7 +732,7 @@ Public Class FlashlightBodyGuards
                             If Exists(uzi_2) Then
                                 If Not uzi_2 Is Nothing Then
                                     uzi_2.Visible = False
-                                    uzi_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                                    uzi_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                     ' Same 100 ms per light and the same recheck of existence as
                                     ' in FlashlightBG.
                                     Wait(100)
@@ -755,7 +747,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(uzi_2) Then
                                     If Not uzi_2 Is Nothing Then
                                         uzi_2.Visible = False
-                                        uzi_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                                        uzi_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                         Wait(100)
                                         If Exists(uzi_2) Then
                                             If Not uzi_2 Is Nothing Then
@@ -773,7 +765,7 @@ Public Class FlashlightBodyGuards
                             If Exists(eagleEye_2) Then
                                 If Not eagleEye_2 Is Nothing Then
                                     eagleEye_2.Visible = False
-                                    eagleEye_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
+                                    eagleEye_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
                                     Wait(100)
                                     If Exists(eagleEye_2) Then
                                         If Not eagleEye_2 Is Nothing Then
@@ -786,7 +778,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(eagleEye_2) Then
                                     If Not eagleEye_2 Is Nothing Then
                                         eagleEye_2.Visible = False
-                                        eagleEye_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
+                                        eagleEye_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
                                         Wait(100)
                                         If Exists(eagleEye_2) Then
                                             If Not eagleEye_2 Is Nothing Then
@@ -803,7 +795,7 @@ Public Class FlashlightBodyGuards
                             If Exists(mp5_2) Then
                                 If Not mp5_2 Is Nothing Then
                                     mp5_2.Visible = False
-                                    mp5_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
+                                    mp5_2.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
                                     Wait(100)
                                     If Exists(mp5_2) Then
                                         If Not mp5_2 Is Nothing Then
@@ -816,7 +808,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(mp5_2) Then
                                     If Not mp5_2 Is Nothing Then
                                         mp5_2.Visible = False
-                                        mp5_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
+                                        mp5_2.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
                                         Wait(100)
                                         If Exists(mp5_2) Then
                                             If Not mp5_2 Is Nothing Then
@@ -833,7 +825,7 @@ Public Class FlashlightBodyGuards
                             If Exists(shotgun_2) Then
                                 If Not shotgun_2 Is Nothing Then
                                     shotgun_2.Visible = False
-                                    shotgun_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                    shotgun_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
                                     Wait(100)
                                     If Exists(shotgun_2) Then
                                         If Not shotgun_2 Is Nothing Then
@@ -846,7 +838,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(shotgun_2) Then
                                     If Not shotgun_2 Is Nothing Then
                                         shotgun_2.Visible = False
-                                        shotgun_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                        shotgun_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
                                         Wait(100)
                                         If Exists(shotgun_2) Then
                                             If Not shotgun_2 Is Nothing Then
@@ -864,7 +856,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar_2) Then
                                 If Not ar_2 Is Nothing Then
                                     ar_2.Visible = False
-                                    ar_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                    ar_2.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                                     Wait(100)
                                     If Exists(ar_2) Then
                                         If Not ar_2 Is Nothing Then
@@ -877,7 +869,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar_2) Then
                                     If Not ar_2 Is Nothing Then
                                         ar_2.Visible = False
-                                        ar_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                        ar_2.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                                         Wait(100)
                                         If Exists(ar_2) Then
                                             If Not ar_2 Is Nothing Then
@@ -894,7 +886,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar2_2) Then
                                 If Not ar2_2 Is Nothing Then
                                     ar2_2.Visible = False
-                                    ar2_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                                    ar2_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                     Wait(100)
                                     If Exists(ar2_2) Then
                                         If Not ar2_2 Is Nothing Then
@@ -907,7 +899,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar2_2) Then
                                     If Not ar2_2 Is Nothing Then
                                         ar2_2.Visible = False
-                                        ar2_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                                        ar2_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                         Wait(100)
                                         If Exists(ar2_2) Then
                                             If Not ar2_2 Is Nothing Then
@@ -924,7 +916,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar3_2) Then
                                 If Not ar3_2 Is Nothing Then
                                     ar3_2.Visible = False
-                                    ar3_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
+                                    ar3_2.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
                                     Wait(100)
                                     If Exists(ar3_2) Then
                                         If Not ar3_2 Is Nothing Then
@@ -937,7 +929,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar3_2) Then
                                     If Not ar3_2 Is Nothing Then
                                         ar3_2.Visible = False
-                                        ar3_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
+                                        ar3_2.AttachToPed(target, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
                                         Wait(100)
                                         If Exists(ar3_2) Then
                                             If Not ar3_2 Is Nothing Then
@@ -954,7 +946,7 @@ Public Class FlashlightBodyGuards
                             If Exists(ar4_2) Then
                                 If Not ar4_2 Is Nothing Then
                                     ar4_2.Visible = False
-                                    ar4_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
+                                    ar4_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
                                     Wait(100)
                                     If Exists(ar4_2) Then
                                         If Not ar4_2 Is Nothing Then
@@ -967,7 +959,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(ar4_2) Then
                                     If Not ar4_2 Is Nothing Then
                                         ar4_2.Visible = False
-                                        ar4_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
+                                        ar4_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
                                         Wait(100)
                                         If Exists(ar4_2) Then
                                             If Not ar4_2 Is Nothing Then
@@ -986,7 +978,7 @@ Public Class FlashlightBodyGuards
                             If Exists(sniper_2) Then
                                 If Not sniper_2 Is Nothing Then
                                     sniper_2.Visible = False
-                                    sniper_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
+                                    sniper_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
                                     Wait(100)
                                     If Exists(sniper_2) Then
                                         If Not sniper_2 Is Nothing Then
@@ -999,7 +991,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(sniper_2) Then
                                     If Not sniper_2 Is Nothing Then
                                         sniper_2.Visible = False
-                                        sniper_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
+                                        sniper_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
                                         Wait(100)
                                         If Exists(sniper_2) Then
                                             If Not sniper_2 Is Nothing Then
@@ -1016,7 +1008,7 @@ Public Class FlashlightBodyGuards
                             If Exists(sniper2_2) Then
                                 If Not sniper2_2 Is Nothing Then
                                     sniper2_2.Visible = False
-                                    sniper2_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
+                                    sniper2_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
                                     Wait(100)
                                     If Exists(sniper2_2) Then
                                         If Not sniper2_2 Is Nothing Then
@@ -1029,7 +1021,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(sniper2_2) Then
                                     If Not sniper2_2 Is Nothing Then
                                         sniper2_2.Visible = False
-                                        sniper2_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
+                                        sniper2_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
                                         Wait(100)
                                         If Exists(sniper2_2) Then
                                             If Not sniper2_2 Is Nothing Then
@@ -1046,7 +1038,7 @@ Public Class FlashlightBodyGuards
                             If Exists(rpg_2) Then
                                 If Not rpg_2 Is Nothing Then
                                     rpg_2.Visible = False
-                                    rpg_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
+                                    rpg_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
                                     Wait(100)
                                     If Exists(rpg_2) Then
                                         If Not rpg_2 Is Nothing Then
@@ -1059,7 +1051,7 @@ Public Class FlashlightBodyGuards
                                 If Exists(rpg_2) Then
                                     If Not rpg_2 Is Nothing Then
                                         rpg_2.Visible = False
-                                        rpg_2.AttachToPed(target, CType(1232, GTA.Bone), New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
+                                        rpg_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
                                         Wait(100)
                                         If Exists(rpg_2) Then
                                             If Not rpg_2 Is Nothing Then
@@ -1188,7 +1180,7 @@ Public Class FlashlightBodyGuards
                         ' Unlike in FlashlightBG, the light is not hidden first, so it shows at
                         ' the guard's position for the 100 ms before it is attached.
                         Wait(100)
-                        light_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                        light_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                     End If
                 End If
             End If
@@ -1203,7 +1195,7 @@ Public Class FlashlightBodyGuards
                 If Exists(eagleEye_1) Then
                     If Not eagleEye_1 Is Nothing Then
                         Wait(100)
-                        eagleEye_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
+                        eagleEye_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
                     End If
                 End If
             End If
@@ -1218,7 +1210,7 @@ Public Class FlashlightBodyGuards
                 If Exists(uzi_1) Then
                     If Not uzi_1 Is Nothing Then
                         Wait(100)
-                        uzi_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                        uzi_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
                     End If
                 End If
             End If
@@ -1232,7 +1224,7 @@ Public Class FlashlightBodyGuards
                 If Exists(mp5_1) Then
                     If Not mp5_1 Is Nothing Then
                         Wait(100)
-                        mp5_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
+                        mp5_1.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
                     End If
                 End If
             End If
@@ -1248,7 +1240,7 @@ Public Class FlashlightBodyGuards
                 If Exists(shotgun_1) Then
                     If Not shotgun_1 Is Nothing Then
                         Wait(100)
-                        shotgun_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                        shotgun_1.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                     End If
                 End If
             End If
@@ -1263,7 +1255,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar_1) Then
                     If Not ar_1 Is Nothing Then
                         Wait(100)
-                        ar_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                        ar_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                     End If
                 End If
             End If
@@ -1278,7 +1270,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar2_1) Then
                     If Not ar2_1 Is Nothing Then
                         Wait(100)
-                        ar2_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
+                        ar2_1.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
                     End If
                 End If
             End If
@@ -1292,7 +1284,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar3_1) Then
                     If Not ar3_1 Is Nothing Then
                         Wait(100)
-                        ar3_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
+                        ar3_1.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
                     End If
                 End If
             End If
@@ -1308,7 +1300,7 @@ Public Class FlashlightBodyGuards
                 If Exists(sniper_1) Then
                     If Not sniper_1 Is Nothing Then
                         Wait(100)
-                        sniper_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
+                        sniper_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1322,7 +1314,7 @@ Public Class FlashlightBodyGuards
                 If Exists(sniper2_1) Then
                     If Not sniper2_1 Is Nothing Then
                         Wait(100)
-                        sniper2_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
+                        sniper2_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1336,7 +1328,7 @@ Public Class FlashlightBodyGuards
                 If Exists(rpg_1) Then
                     If Not rpg_1 Is Nothing Then
                         Wait(100)
-                        rpg_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
+                        rpg_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1444,7 +1436,7 @@ Public Class FlashlightBodyGuards
                 If Exists(light_1) Then
                     If Not light_1 Is Nothing Then
                         Wait(100)
-                        light_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                        light_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                     End If
                 End If
             End If
@@ -1459,7 +1451,7 @@ Public Class FlashlightBodyGuards
                 If Exists(eagleEye_1) Then
                     If Not eagleEye_1 Is Nothing Then
                         Wait(100)
-                        eagleEye_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
+                        eagleEye_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
                     End If
                 End If
             End If
@@ -1473,7 +1465,7 @@ Public Class FlashlightBodyGuards
                 If Exists(uzi_1) Then
                     If Not uzi_1 Is Nothing Then
                         Wait(100)
-                        uzi_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                        uzi_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
                     End If
                 End If
             End If
@@ -1487,7 +1479,7 @@ Public Class FlashlightBodyGuards
                 If Exists(mp5_1) Then
                     If Not mp5_1 Is Nothing Then
                         Wait(100)
-                        mp5_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
+                        mp5_1.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
                     End If
                 End If
             End If
@@ -1501,7 +1493,7 @@ Public Class FlashlightBodyGuards
                 If Exists(shotgun_1) Then
                     If Not shotgun_1 Is Nothing Then
                         Wait(100)
-                        shotgun_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                        shotgun_1.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                     End If
                 End If
             End If
@@ -1516,7 +1508,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar_1) Then
                     If Not ar_1 Is Nothing Then
                         Wait(100)
-                        ar_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                        ar_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                     End If
                 End If
             End If
@@ -1530,7 +1522,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar2_1) Then
                     If Not ar2_1 Is Nothing Then
                         Wait(100)
-                        ar2_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
+                        ar2_1.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
                     End If
                 End If
             End If
@@ -1544,7 +1536,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar3_1) Then
                     If Not ar3_1 Is Nothing Then
                         Wait(100)
-                        ar3_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
+                        ar3_1.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
                     End If
                 End If
             End If
@@ -1558,7 +1550,7 @@ Public Class FlashlightBodyGuards
                 If Exists(sniper_1) Then
                     If Not sniper_1 Is Nothing Then
                         Wait(100)
-                        sniper_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
+                        sniper_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1572,7 +1564,7 @@ Public Class FlashlightBodyGuards
                 If Exists(sniper2_1) Then
                     If Not sniper2_1 Is Nothing Then
                         Wait(100)
-                        sniper2_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
+                        sniper2_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1586,7 +1578,7 @@ Public Class FlashlightBodyGuards
                 If Exists(rpg_1) Then
                     If Not rpg_1 Is Nothing Then
                         Wait(100)
-                        rpg_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
+                        rpg_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1695,7 +1687,7 @@ Public Class FlashlightBodyGuards
                 If Exists(light_1) Then
                     If Not light_1 Is Nothing Then
                         Wait(100)
-                        light_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                        light_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                     End If
                 End If
             End If
@@ -1710,7 +1702,7 @@ Public Class FlashlightBodyGuards
                 If Exists(eagleEye_1) Then
                     If Not eagleEye_1 Is Nothing Then
                         Wait(100)
-                        eagleEye_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
+                        eagleEye_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.2, -0.021, 0), New Vector3(0, 0.07, 0))
                     End If
                 End If
             End If
@@ -1724,7 +1716,7 @@ Public Class FlashlightBodyGuards
                 If Exists(uzi_1) Then
                     If Not uzi_1 Is Nothing Then
                         Wait(100)
-                        uzi_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                        uzi_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
                     End If
                 End If
             End If
@@ -1738,7 +1730,7 @@ Public Class FlashlightBodyGuards
                 If Exists(mp5_1) Then
                     If Not mp5_1 Is Nothing Then
                         Wait(100)
-                        mp5_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
+                        mp5_1.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0, -0.005), New Vector3(0, 0, -0.03))
                     End If
                 End If
             End If
@@ -1752,7 +1744,7 @@ Public Class FlashlightBodyGuards
                 If Exists(shotgun_1) Then
                     If Not shotgun_1 Is Nothing Then
                         Wait(100)
-                        shotgun_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                        shotgun_1.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                     End If
                 End If
             End If
@@ -1767,7 +1759,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar_1) Then
                     If Not ar_1 Is Nothing Then
                         Wait(100)
-                        ar_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                        ar_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                     End If
                 End If
             End If
@@ -1781,7 +1773,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar2_1) Then
                     If Not ar2_1 Is Nothing Then
                         Wait(100)
-                        ar2_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
+                        ar2_1.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.005), New Vector3(0, 0.1, -0.04))
                     End If
                 End If
             End If
@@ -1795,7 +1787,7 @@ Public Class FlashlightBodyGuards
                 If Exists(ar3_1) Then
                     If Not ar3_1 Is Nothing Then
                         Wait(100)
-                        ar3_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
+                        ar3_1.AttachToPed(p, Bone.RightHand, New Vector3(0.028, 0.02, -0.005), New Vector3(0, 0.1, -0.04))
                     End If
                 End If
             End If
@@ -1809,7 +1801,7 @@ Public Class FlashlightBodyGuards
                 If Exists(sniper_1) Then
                     If Not sniper_1 Is Nothing Then
                         Wait(100)
-                        sniper_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
+                        sniper_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.03, -0.025, 0.05), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1823,7 +1815,7 @@ Public Class FlashlightBodyGuards
                 If Exists(sniper2_1) Then
                     If Not sniper2_1 Is Nothing Then
                         Wait(100)
-                        sniper2_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
+                        sniper2_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.16, -0.025, 0.07), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
@@ -1837,7 +1829,7 @@ Public Class FlashlightBodyGuards
                 If Exists(rpg_1) Then
                     If Not rpg_1 Is Nothing Then
                         Wait(100)
-                        rpg_1.AttachToPed(p, CType(1232, GTA.Bone), New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
+                        rpg_1.AttachToPed(p, Bone.RightHand, New Vector3(-0.07, 0, 0.05), New Vector3(0, 0, 0))
                     End If
                 End If
             End If
