@@ -327,26 +327,26 @@ Public Class FlashlightBodyGuards
                         ' until the key is pressed again. Guards spawned here have
                         ' CanSwitchWeapons turned off.
                         If wp = Weapon.Handgun_Glock Then
-                            Dim uzi_1 As GTA.Object = World.CreateObject("light_1", target.Position)
-                            If Exists(uzi_1) Then
-                                If Not uzi_1 Is Nothing Then
+                            Dim glock_1 As GTA.Object = World.CreateObject("light_1", target.Position)
+                            If Exists(glock_1) Then
+                                If Not glock_1 Is Nothing Then
                                     ' Hidden before attaching and shown only after the wait, so it
                                     ' is never visible at the spot where it was created.
-                                    uzi_1.Visible = False
+                                    glock_1.Visible = False
                                     ' The right hand bone, with per-weapon position and rotation offsets.
                                     ' Keep these in step with the same weapon in LaserSightBG and
                                     ' BuildWeapons1 to 3, so a rebuilt light sits where the
                                     ' spawned one did.
-                                    uzi_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                                    glock_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                     ' Wait hands control back to the game for 100 ms per light. A
                                     ' key press therefore takes about 100 ms for each member
                                     ' holding a listed weapon. The object can also be removed in
                                     ' the meantime, which is why its existence is checked again
                                     ' before it is shown.
                                     Wait(100)
-                                    If Exists(uzi_1) Then
-                                        If Not uzi_1 Is Nothing Then
-                                            uzi_1.Visible = True
+                                    If Exists(glock_1) Then
+                                        If Not glock_1 Is Nothing Then
+                                            glock_1.Visible = True
                                         End If
                                     End If
                                 End If
@@ -354,15 +354,15 @@ Public Class FlashlightBodyGuards
                                 ' If the first object did not come into existence, one more is
                                 ' created with the same steps. If that also fails, the member is
                                 ' left without a light.
-                                uzi_1 = World.CreateObject("light_1", target.Position)
-                                If Exists(uzi_1) Then
-                                    If Not uzi_1 Is Nothing Then
-                                        uzi_1.Visible = False
-                                        uzi_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                                glock_1 = World.CreateObject("light_1", target.Position)
+                                If Exists(glock_1) Then
+                                    If Not glock_1 Is Nothing Then
+                                        glock_1.Visible = False
+                                        glock_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                         Wait(100)
-                                        If Exists(uzi_1) Then
-                                            If Not uzi_1 Is Nothing Then
-                                                uzi_1.Visible = True
+                                        If Exists(glock_1) Then
+                                            If Not glock_1 Is Nothing Then
+                                                glock_1.Visible = True
                                             End If
                                         End If
                                     End If
@@ -435,11 +435,72 @@ Public Class FlashlightBodyGuards
 
                         ' The Uzi uses the same offsets as weapon code 3 in BuildWeapons1.
                         If wp = Weapon.SMG_Uzi Then
+                            Dim uzi_1 As GTA.Object = World.CreateObject("light_1", target.Position)
+                            If Exists(uzi_1) Then
+                                If Not uzi_1 Is Nothing Then
+                                    uzi_1.Visible = False
+                                    uzi_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                    Wait(100)
+                                    If Exists(uzi_1) Then
+                                        If Not uzi_1 Is Nothing Then
+                                            uzi_1.Visible = True
+                                        End If
+                                    End If
+                                End If
+                            Else
+                                uzi_1 = World.CreateObject("light_1", target.Position)
+                                If Exists(uzi_1) Then
+                                    If Not uzi_1 Is Nothing Then
+                                        uzi_1.Visible = False
+                                        uzi_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                        Wait(100)
+                                        If Exists(uzi_1) Then
+                                            If Not uzi_1 Is Nothing Then
+                                                uzi_1.Visible = True
+                                            End If
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+
+
+                        If wp = Weapon.Shotgun_Baretta Then
+                            Dim baretta_1 As GTA.Object = World.CreateObject("light_1", target.Position)
+                            If Exists(baretta_1) Then
+                                If Not baretta_1 Is Nothing Then
+                                    baretta_1.Visible = False
+                                    baretta_1.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                    Wait(100)
+                                    If Exists(baretta_1) Then
+                                        If Not baretta_1 Is Nothing Then
+                                            baretta_1.Visible = True
+                                        End If
+                                    End If
+                                End If
+                            Else
+                                baretta_1 = World.CreateObject("light_1", target.Position)
+                                If Exists(baretta_1) Then
+                                    If Not baretta_1 Is Nothing Then
+                                        baretta_1.Visible = False
+                                        baretta_1.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                        Wait(100)
+                                        If Exists(baretta_1) Then
+                                            If Not baretta_1 Is Nothing Then
+                                                baretta_1.Visible = True
+                                            End If
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+
+                        If wp = Weapon.Shotgun_Basic Then
                             Dim shotgun_1 As GTA.Object = World.CreateObject("light_1", target.Position)
                             If Exists(shotgun_1) Then
                                 If Not shotgun_1 Is Nothing Then
                                     shotgun_1.Visible = False
-                                    shotgun_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                    shotgun_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                     Wait(100)
                                     If Exists(shotgun_1) Then
                                         If Not shotgun_1 Is Nothing Then
@@ -452,72 +513,11 @@ Public Class FlashlightBodyGuards
                                 If Exists(shotgun_1) Then
                                     If Not shotgun_1 Is Nothing Then
                                         shotgun_1.Visible = False
-                                        shotgun_1.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                        shotgun_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                         Wait(100)
                                         If Exists(shotgun_1) Then
                                             If Not shotgun_1 Is Nothing Then
                                                 shotgun_1.Visible = True
-                                            End If
-                                        End If
-                                    End If
-                                End If
-                            End If
-                        End If
-
-
-                        If wp = Weapon.Shotgun_Baretta Then
-                            Dim ar_1 As GTA.Object = World.CreateObject("light_1", target.Position)
-                            If Exists(ar_1) Then
-                                If Not ar_1 Is Nothing Then
-                                    ar_1.Visible = False
-                                    ar_1.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                                    Wait(100)
-                                    If Exists(ar_1) Then
-                                        If Not ar_1 Is Nothing Then
-                                            ar_1.Visible = True
-                                        End If
-                                    End If
-                                End If
-                            Else
-                                ar_1 = World.CreateObject("light_1", target.Position)
-                                If Exists(ar_1) Then
-                                    If Not ar_1 Is Nothing Then
-                                        ar_1.Visible = False
-                                        ar_1.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                                        Wait(100)
-                                        If Exists(ar_1) Then
-                                            If Not ar_1 Is Nothing Then
-                                                ar_1.Visible = True
-                                            End If
-                                        End If
-                                    End If
-                                End If
-                            End If
-                        End If
-
-                        If wp = Weapon.Shotgun_Basic Then
-                            Dim ar2_1 As GTA.Object = World.CreateObject("light_1", target.Position)
-                            If Exists(ar2_1) Then
-                                If Not ar2_1 Is Nothing Then
-                                    ar2_1.Visible = False
-                                    ar2_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                                    Wait(100)
-                                    If Exists(ar2_1) Then
-                                        If Not ar2_1 Is Nothing Then
-                                            ar2_1.Visible = True
-                                        End If
-                                    End If
-                                End If
-                            Else
-                                ar2_1 = World.CreateObject("light_1", target.Position)
-                                If Exists(ar2_1) Then
-                                    If Not ar2_1 Is Nothing Then
-                                        ar2_1.Visible = False
-                                        ar2_1.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                                        Wait(100)
-                                        If Exists(ar2_1) Then
-                                            If Not ar2_1 Is Nothing Then
-                                                ar2_1.Visible = True
                                             End If
                                         End If
                                     End If
@@ -728,30 +728,30 @@ Public Class FlashlightBodyGuards
                         'rebuild
                         Dim wp As GTA.Weapon = target.weapons.current
                         If wp = Weapon.Handgun_Glock Then
-                            Dim uzi_2 As GTA.Object = World.CreateObject("light_2", target.Position)
-                            If Exists(uzi_2) Then
-                                If Not uzi_2 Is Nothing Then
-                                    uzi_2.Visible = False
-                                    uzi_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                            Dim glock_2 As GTA.Object = World.CreateObject("light_2", target.Position)
+                            If Exists(glock_2) Then
+                                If Not glock_2 Is Nothing Then
+                                    glock_2.Visible = False
+                                    glock_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                     ' Same 100 ms per light and the same recheck of existence as
                                     ' in FlashlightBG.
                                     Wait(100)
-                                    If Exists(uzi_2) Then
-                                        If Not uzi_2 Is Nothing Then
-                                            uzi_2.Visible = True
+                                    If Exists(glock_2) Then
+                                        If Not glock_2 Is Nothing Then
+                                            glock_2.Visible = True
                                         End If
                                     End If
                                 End If
                             Else
-                                uzi_2 = World.CreateObject("light_2", target.Position)
-                                If Exists(uzi_2) Then
-                                    If Not uzi_2 Is Nothing Then
-                                        uzi_2.Visible = False
-                                        uzi_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
+                                glock_2 = World.CreateObject("light_2", target.Position)
+                                If Exists(glock_2) Then
+                                    If Not glock_2 Is Nothing Then
+                                        glock_2.Visible = False
+                                        glock_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                                         Wait(100)
-                                        If Exists(uzi_2) Then
-                                            If Not uzi_2 Is Nothing Then
-                                                uzi_2.Visible = True
+                                        If Exists(glock_2) Then
+                                            If Not glock_2 Is Nothing Then
+                                                glock_2.Visible = True
                                             End If
                                         End If
                                     End If
@@ -821,11 +821,72 @@ Public Class FlashlightBodyGuards
                         End If
 
                         If wp = Weapon.SMG_Uzi Then
+                            Dim uzi_2 As GTA.Object = World.CreateObject("light_2", target.Position)
+                            If Exists(uzi_2) Then
+                                If Not uzi_2 Is Nothing Then
+                                    uzi_2.Visible = False
+                                    uzi_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                    Wait(100)
+                                    If Exists(uzi_2) Then
+                                        If Not uzi_2 Is Nothing Then
+                                            uzi_2.Visible = True
+                                        End If
+                                    End If
+                                End If
+                            Else
+                                uzi_2 = World.CreateObject("light_2", target.Position)
+                                If Exists(uzi_2) Then
+                                    If Not uzi_2 Is Nothing Then
+                                        uzi_2.Visible = False
+                                        uzi_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                        Wait(100)
+                                        If Exists(uzi_2) Then
+                                            If Not uzi_2 Is Nothing Then
+                                                uzi_2.Visible = True
+                                            End If
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+
+
+                        If wp = Weapon.Shotgun_Baretta Then
+                            Dim baretta_2 As GTA.Object = World.CreateObject("light_2", target.Position)
+                            If Exists(baretta_2) Then
+                                If Not baretta_2 Is Nothing Then
+                                    baretta_2.Visible = False
+                                    baretta_2.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                    Wait(100)
+                                    If Exists(baretta_2) Then
+                                        If Not baretta_2 Is Nothing Then
+                                            baretta_2.Visible = True
+                                        End If
+                                    End If
+                                End If
+                            Else
+                                baretta_2 = World.CreateObject("light_2", target.Position)
+                                If Exists(baretta_2) Then
+                                    If Not baretta_2 Is Nothing Then
+                                        baretta_2.Visible = False
+                                        baretta_2.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                                        Wait(100)
+                                        If Exists(baretta_2) Then
+                                            If Not baretta_2 Is Nothing Then
+                                                baretta_2.Visible = True
+                                            End If
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+
+                        If wp = Weapon.Shotgun_Basic Then
                             Dim shotgun_2 As GTA.Object = World.CreateObject("light_2", target.Position)
                             If Exists(shotgun_2) Then
                                 If Not shotgun_2 Is Nothing Then
                                     shotgun_2.Visible = False
-                                    shotgun_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                    shotgun_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                     Wait(100)
                                     If Exists(shotgun_2) Then
                                         If Not shotgun_2 Is Nothing Then
@@ -838,72 +899,11 @@ Public Class FlashlightBodyGuards
                                 If Exists(shotgun_2) Then
                                     If Not shotgun_2 Is Nothing Then
                                         shotgun_2.Visible = False
-                                        shotgun_2.AttachToPed(target, Bone.RightHand, New Vector3(-0.25, -0.1, 0), New Vector3(0, -0.09, 0.18))
+                                        shotgun_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                                         Wait(100)
                                         If Exists(shotgun_2) Then
                                             If Not shotgun_2 Is Nothing Then
                                                 shotgun_2.Visible = True
-                                            End If
-                                        End If
-                                    End If
-                                End If
-                            End If
-                        End If
-
-
-                        If wp = Weapon.Shotgun_Baretta Then
-                            Dim ar_2 As GTA.Object = World.CreateObject("light_2", target.Position)
-                            If Exists(ar_2) Then
-                                If Not ar_2 Is Nothing Then
-                                    ar_2.Visible = False
-                                    ar_2.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                                    Wait(100)
-                                    If Exists(ar_2) Then
-                                        If Not ar_2 Is Nothing Then
-                                            ar_2.Visible = True
-                                        End If
-                                    End If
-                                End If
-                            Else
-                                ar_2 = World.CreateObject("light_2", target.Position)
-                                If Exists(ar_2) Then
-                                    If Not ar_2 Is Nothing Then
-                                        ar_2.Visible = False
-                                        ar_2.AttachToPed(target, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
-                                        Wait(100)
-                                        If Exists(ar_2) Then
-                                            If Not ar_2 Is Nothing Then
-                                                ar_2.Visible = True
-                                            End If
-                                        End If
-                                    End If
-                                End If
-                            End If
-                        End If
-
-                        If wp = Weapon.Shotgun_Basic Then
-                            Dim ar2_2 As GTA.Object = World.CreateObject("light_2", target.Position)
-                            If Exists(ar2_2) Then
-                                If Not ar2_2 Is Nothing Then
-                                    ar2_2.Visible = False
-                                    ar2_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                                    Wait(100)
-                                    If Exists(ar2_2) Then
-                                        If Not ar2_2 Is Nothing Then
-                                            ar2_2.Visible = True
-                                        End If
-                                    End If
-                                End If
-                            Else
-                                ar2_2 = World.CreateObject("light_2", target.Position)
-                                If Exists(ar2_2) Then
-                                    If Not ar2_2 Is Nothing Then
-                                        ar2_2.Visible = False
-                                        ar2_2.AttachToPed(target, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
-                                        Wait(100)
-                                        If Exists(ar2_2) Then
-                                            If Not ar2_2 Is Nothing Then
-                                                ar2_2.Visible = True
                                             End If
                                         End If
                                     End If
@@ -1159,7 +1159,7 @@ Public Class FlashlightBodyGuards
         Dim uzi_1 As GTA.Object
         Dim mp5_1 As GTA.Object
         Dim shotgun_1 As GTA.Object
-        Dim ar_1 As GTA.Object
+        Dim baretta_1 As GTA.Object
         Dim ar2_1 As GTA.Object
         Dim ar3_1 As GTA.Object
         Dim sniper_1 As GTA.Object
@@ -1251,11 +1251,11 @@ Public Class FlashlightBodyGuards
             p.Weapons.BarettaShotgun.Ammo = 999999
             If Lamp = 0 Then
             Else
-                ar_1 = World.CreateObject(lightz, p.Position)
-                If Exists(ar_1) Then
-                    If Not ar_1 Is Nothing Then
+                baretta_1 = World.CreateObject(lightz, p.Position)
+                If Exists(baretta_1) Then
+                    If Not baretta_1 Is Nothing Then
                         Wait(100)
-                        ar_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                        baretta_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                     End If
                 End If
             End If
@@ -1420,7 +1420,7 @@ Public Class FlashlightBodyGuards
         Dim uzi_1 As GTA.Object
         Dim mp5_1 As GTA.Object
         Dim shotgun_1 As GTA.Object
-        Dim ar_1 As GTA.Object
+        Dim baretta_1 As GTA.Object
         Dim ar2_1 As GTA.Object
         Dim ar3_1 As GTA.Object
         Dim sniper_1 As GTA.Object
@@ -1504,11 +1504,11 @@ Public Class FlashlightBodyGuards
             p.Weapons.BarettaShotgun.Ammo = 999999
             If Lamp2 = 0 Then
             Else
-                ar_1 = World.CreateObject(lightz, p.Position)
-                If Exists(ar_1) Then
-                    If Not ar_1 Is Nothing Then
+                baretta_1 = World.CreateObject(lightz, p.Position)
+                If Exists(baretta_1) Then
+                    If Not baretta_1 Is Nothing Then
                         Wait(100)
-                        ar_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                        baretta_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                     End If
                 End If
             End If
@@ -1671,7 +1671,7 @@ Public Class FlashlightBodyGuards
         Dim uzi_1 As GTA.Object
         Dim mp5_1 As GTA.Object
         Dim shotgun_1 As GTA.Object
-        Dim ar_1 As GTA.Object
+        Dim baretta_1 As GTA.Object
         Dim ar2_1 As GTA.Object
         Dim ar3_1 As GTA.Object
         Dim sniper_1 As GTA.Object
@@ -1755,11 +1755,11 @@ Public Class FlashlightBodyGuards
             p.Weapons.BarettaShotgun.Ammo = 999999
             If Lamp3 = 0 Then
             Else
-                ar_1 = World.CreateObject(lightz, p.Position)
-                If Exists(ar_1) Then
-                    If Not ar_1 Is Nothing Then
+                baretta_1 = World.CreateObject(lightz, p.Position)
+                If Exists(baretta_1) Then
+                    If Not baretta_1 Is Nothing Then
                         Wait(100)
-                        ar_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                        baretta_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                     End If
                 End If
             End If
