@@ -30,19 +30,17 @@ Public Class SwatLights
             Native.Function.Call("PRINT_STRING_WITH_LITERAL_STRING_NOW", "STRING", "Special Police Weapon Lighting Deactivated", 4000, 1)
             ' On deactivation every light_1 and light_2 in the world is deleted, except those
             ' within 1 unit of the player.
-            Dim GetAllObjects As [Object]() = World.GetAllObjects(CType("light_1", Model))
-            For Each [Object] In GetAllObjects
-                If Me.Exists([Object]) AndAlso [Object] IsNot Nothing Then
-                    If [Object].Position.DistanceTo(Player.Character.Position) >= 1 Then
-                        [Object].Delete()
+            For Each light_object In World.GetAllObjects("light_1")
+                If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                    If light_object.Position.DistanceTo(Player.Character.Position) >= 1 Then
+                        light_object.Delete()
                     End If
                 End If
             Next
-            Dim objects As [Object]() = World.GetAllObjects(CType("light_2", Model))
-            For Each [object] In objects
-                If Me.Exists([object]) AndAlso [object] IsNot Nothing Then
-                    If [object].Position.DistanceTo(Player.Character.Position) >= 1 Then
-                        [object].Delete()
+            For Each light_object In World.GetAllObjects("light_2")
+                If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                    If light_object.Position.DistanceTo(Player.Character.Position) >= 1 Then
+                        light_object.Delete()
                     End If
                 End If
             Next
@@ -64,8 +62,7 @@ Public Class SwatLights
     ''' deleted, and so is any light 60 or more from the player.
     ''' </summary>
     Private Sub KeepPoliceLightsProper_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Tick
-        Dim GetAllPeds As Ped() = World.GetAllPeds()
-        For Each p As Ped In GetAllPeds
+        For Each p As Ped In World.GetAllPeds()
             If Me.Exists(p) Then
                 If p Is Nothing Then Continue For
 
@@ -75,19 +72,17 @@ Public Class SwatLights
 
                 If p.isInGroup Then Continue For
                 If Me.Exists(p) AndAlso p IsNot Nothing AndAlso Not p.isInGroup AndAlso p.PedType = PedType.Cop AndAlso p.isInVehicle AndAlso Not p = Player.Character Then
-                    Dim GetAllObjects As [Object]() = World.GetAllObjects(CType("light_1", Model))
-                    For Each [Object] In GetAllObjects
-                        If Me.Exists([Object]) AndAlso [Object] IsNot Nothing Then
-                            If [Object].Position.DistanceTo(p.Position) <= 0.6 Then
-                                [Object].Delete()
+                    For Each light_object In World.GetAllObjects("light_1")
+                        If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                            If light_object.Position.DistanceTo(p.Position) <= 0.6 Then
+                                light_object.Delete()
                             End If
                         End If
                     Next
-                    Dim objects As [Object]() = World.GetAllObjects(CType("light_2", Model))
-                    For Each [object] In objects
-                        If Me.Exists([object]) AndAlso [object] IsNot Nothing Then
-                            If [object].Position.DistanceTo(p.Position) <= 0.6 Then
-                                [object].Delete()
+                    For Each light_object In World.GetAllObjects("light_2")
+                        If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                            If light_object.Position.DistanceTo(p.Position) <= 0.6 Then
+                                light_object.Delete()
                             End If
                         End If
                     Next
@@ -95,19 +90,17 @@ Public Class SwatLights
             End If
         Next
         ' This sweep removes lights whose cop has walked or driven far from the player.
-        Dim GetAllObjects2 As [Object]() = World.GetAllObjects(CType("light_1", Model))
-        For Each [Object] In GetAllObjects2
-            If Me.Exists([Object]) AndAlso [Object] IsNot Nothing Then
-                If [Object].Position.DistanceTo(Player.Character.Position) >= 60 Then
-                    [Object].Delete()
+        For Each light_object In World.GetAllObjects("light_1")
+            If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                If light_object.Position.DistanceTo(Player.Character.Position) >= 60 Then
+                    light_object.Delete()
                 End If
             End If
         Next
-        Dim objects2 As [Object]() = World.GetAllObjects(CType("light_2", Model))
-        For Each [object] In objects2
-            If Me.Exists([object]) AndAlso [object] IsNot Nothing Then
-                If [object].Position.DistanceTo(Player.Character.Position) >= 60 Then
-                    [object].Delete()
+        For Each light_object In World.GetAllObjects("light_2")
+            If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                If light_object.Position.DistanceTo(Player.Character.Position) >= 60 Then
+                    light_object.Delete()
                 End If
             End If
         Next
@@ -116,8 +109,7 @@ Public Class SwatLights
         ' Runs at most once per 150 ms of timer time. The timer is restarted after each pass, so
         ' lights are attached in batches rather than on every tick.
         If Swat AndAlso timer.ElapsedTime >= 150 Then
-            Dim GetAllPeds As Ped() = World.GetAllPeds()
-            For Each p As Ped In GetAllPeds
+            For Each p As Ped In World.GetAllPeds()
                 If Me.Exists(p) Then
                     If p Is Nothing Then Continue For
 
@@ -137,19 +129,17 @@ Public Class SwatLights
                     ' each pass replaces the cop's lights instead of stacking more on the same
                     ' ped.
                     If Me.Exists(p) AndAlso p IsNot Nothing AndAlso Not p.isInGroup AndAlso p.PedType = PedType.Cop AndAlso Not p.isOnScreen AndAlso Not p = Player.Character Then
-                        Dim GetAllObjects As [Object]() = World.GetAllObjects(CType("light_1", Model))
-                        For Each [Object] In GetAllObjects
-                            If Me.Exists([Object]) AndAlso [Object] IsNot Nothing Then
-                                If [Object].Position.DistanceTo(p.Position) <= 0.7 Then
-                                    [Object].Delete()
+                        For Each light_object In World.GetAllObjects("light_1")
+                            If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                                If light_object.Position.DistanceTo(p.Position) <= 0.7 Then
+                                    light_object.Delete()
                                 End If
                             End If
                         Next
-                        Dim objects As [Object]() = World.GetAllObjects(CType("light_2", Model))
-                        For Each [object] In objects
-                            If Me.Exists([object]) AndAlso [object] IsNot Nothing Then
-                                If [object].Position.DistanceTo(p.Position) <= 0.7 Then
-                                    [object].Delete()
+                        For Each light_object In World.GetAllObjects("light_2")
+                            If Me.Exists(light_object) AndAlso light_object IsNot Nothing Then
+                                If light_object.Position.DistanceTo(p.Position) <= 0.7 Then
+                                    light_object.Delete()
                                 End If
                             End If
                         Next
@@ -228,13 +218,13 @@ Public Class SwatLights
                     light_1.Visible = True
                 End If
             Else
-                Dim light_2 As [Object] = World.CreateObject("light_1", p.Position)
-                If Me.Exists(light_2) AndAlso light_2 IsNot Nothing Then
-                    light_2.Visible = False
-                    light_2.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
+                light_1 = World.CreateObject("light_1", p.Position)
+                If Me.Exists(light_1) AndAlso light_1 IsNot Nothing Then
+                    light_1.Visible = False
+                    light_1.AttachToPed(p, Bone.RightHand, New Vector3(0.29, 0, -0.04), New Vector3(0, 0.065, -0.015))
                     Me.Wait(10)
-                    If Me.Exists(light_2) AndAlso light_2 IsNot Nothing Then
-                        light_2.Visible = True
+                    If Me.Exists(light_1) AndAlso light_1 IsNot Nothing Then
+                        light_1.Visible = True
                     End If
                 End If
             End If
@@ -270,13 +260,13 @@ Public Class SwatLights
                     light_1.Visible = True
                 End If
             Else
-                Dim light_2 As [Object] = World.CreateObject("light_1", p.Position)
-                If Me.Exists(light_2) AndAlso light_2 IsNot Nothing Then
-                    light_2.Visible = False
-                    light_2.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
+                light_1 = World.CreateObject("light_1", p.Position)
+                If Me.Exists(light_1) AndAlso light_1 IsNot Nothing Then
+                    light_1.Visible = False
+                    light_1.AttachToPed(p, Bone.RightHand, New Vector3(0.1, 0, -0.05), New Vector3(0, 0.09, -0.015))
                     Me.Wait(10)
-                    If Me.Exists(light_2) AndAlso light_2 IsNot Nothing Then
-                        light_2.Visible = True
+                    If Me.Exists(light_1) AndAlso light_1 IsNot Nothing Then
+                        light_1.Visible = True
                     End If
                 End If
             End If
