@@ -12,20 +12,20 @@ Public Class LasersightPlayer
     ''' Set by the toggle key and read on every tick. It decides whether sprinting or aiming
     ''' rebuilds the light or only removes it.
     ''' </summary>
-    Private flash As Boolean = False
+    Private laser As Boolean = False
     Public Sub New()
-        BindKey(Settings.GetValueKey("LaserSight", "SETTINGS", Keys.Y), AddressOf Flashlight4Player)
-        BindKey(Settings.GetValueKey("LaserSight Once", "SETTINGS", Keys.I), AddressOf Flashlight)
+        BindKey(Settings.GetValueKey("LaserSight", "SETTINGS", Keys.Y), AddressOf LaserSight4Player)
+        BindKey(Settings.GetValueKey("LaserSight Once", "SETTINGS", Keys.I), AddressOf LaserSight)
     End Sub
     ''' <summary>
     ''' Toggle key handler. The first press places a light for the current weapon, and the next
     ''' press deletes lights.
     ''' </summary>
-    Private Sub Flashlight4Player()
+    Private Sub LaserSight4Player()
         ' The flag flips before anything else. It is true even when the current weapon has no
         ' entry below and no light gets placed.
-        flash = Not flash
-        If flash = True Then
+        laser = Not laser
+        If laser = True Then
             ' A light placed with the once key is removed first, so no second one is stacked on the hand.
             For Each obj As GTA.Object In World.GetAllObjects("light_2")
                 If Exists(obj) AndAlso obj IsNot Nothing Then
@@ -48,7 +48,7 @@ Public Class LasersightPlayer
                 If Exists(obj) AndAlso obj IsNot Nothing Then
                     obj.Visible = False
                     ' The offset and rotation are relative to the right-hand bone and are tuned
-                    ' for each weapon. The same numbers are repeated in Flashlight2, so a change
+                    ' for each weapon. The same numbers are repeated in LaserSight2, so a change
                     ' must be made in both places.
                     obj.AttachToPed(p, Bone.RightHand, New Vector3(-0.22, -0.012, 0), New Vector3(0, 0.07, 0))
                     ' The script pauses here, and the object can be gone by the time it resumes.
@@ -296,8 +296,8 @@ Public Class LasersightPlayer
     ''' Runs every tick. Later steps override earlier ones, so the order matters. The vehicle and
     ''' phone checks near the end decide the light's final visibility for this tick.
     ''' </summary>
-    Private Sub FlashlightOnProperly_Tick(sender As Object, e As EventArgs) Handles MyBase.Tick
-        If flash = True Then
+    Private Sub LaserSightOnProperly_Tick(sender As Object, e As EventArgs) Handles MyBase.Tick
+        If laser = True Then
             Dim p As Ped = Player.Character
             ' Holding Cover blocks this step, so sprinting or aiming from cover leaves the light
             ' alone.
@@ -313,8 +313,8 @@ Public Class LasersightPlayer
                 Next
                 ' The old light is deleted first, so the rebuild does not stack a second light on
                 ' the hand. While the key stays held, this runs on later ticks too, and the 1000
-                ' ms wait inside Flashlight2 spaces out the rebuilds.
-                Flashlight2()
+                ' ms wait inside LaserSight2 spaces out the rebuilds.
+                LaserSight2()
             End If
             If Game.isGameKeyPressed(GameKey.Aim) AndAlso Not Game.isGameKeyPressed(GameKey.Cover) Then
                 For Each obj As GTA.Object In World.GetAllObjects("light_2")
@@ -324,12 +324,12 @@ Public Class LasersightPlayer
                         End If
                     End If
                 Next
-                Flashlight2()
+                LaserSight2()
             End If
         End If
         ' When the toggle is off, sprinting or aiming only removes nearby lights. A light placed
         ' with the once key is dropped as soon as the player sprints or aims.
-        If flash = False Then
+        If laser = False Then
             Dim p As Ped = Player.Character
             If Game.isGameKeyPressed(GameKey.Sprint) AndAlso Not Game.isGameKeyPressed(GameKey.Cover) Then
                 For Each obj As GTA.Object In World.GetAllObjects("light_2")
@@ -435,7 +435,7 @@ Public Class LasersightPlayer
     ''' Once key handler. It replaces the nearby light (within 0.5) with a fresh one for the current
     ''' weapon and leaves the toggle flag unchanged.
     ''' </summary>
-    Private Sub Flashlight()
+    Private Sub LaserSight()
         For Each obj As GTA.Object In World.GetAllObjects("light_2")
             If Exists(obj) AndAlso obj IsNot Nothing Then
                 If obj.Position.DistanceTo(Player.Character.Position) <= 0.5 Then
@@ -443,14 +443,14 @@ Public Class LasersightPlayer
                 End If
             End If
         Next
-        Flashlight2()
+        LaserSight2()
     End Sub
     ''' <summary>
     ''' Places a light for the current weapon using the same per-weapon offsets as the toggle
     ''' handler. It shows the light at once and then waits 1000 ms, and it does not change the
     ''' toggle flag.
     ''' </summary>
-    Private Sub Flashlight2()
+    Private Sub LaserSight2()
         ' The weapon is read before the player check below. Only the placement depends on that
         ' check.
         Dim wep As Weapon = Player.Character.Weapons.Current
